@@ -64,6 +64,7 @@ Public Class BotonImagen
             Me.Attributes(evento_hover) = "MM_swapImage('" & Me.ClientID & "','','" & strImg & "',1);"
             Me.Attributes(evento_out) = "MM_swapImgRestore();"
             strImg = strImg.Replace("botones_rol", "botones_cli")
+            Me.Attributes(evento_down) = "MM_swapImage('" & Me.ClientID & "','','" & strImg & "',1);"
         Else
             ' A disabled button renders the image from the "botones_dis" folder and loses the
             ' hover handlers.

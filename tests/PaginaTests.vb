@@ -62,6 +62,7 @@ Public Class PaginaTests
         Dim boton As String = Regex.Match(sitio.Leer(), "<input type=""image"" name=""btnGuardar""[^>]*>").Value
         Assert.Contains("onmouseover=""MM_swapImage('btnGuardar','','../../img/botones_rol/guardar.gif',1);""", boton)
         Assert.Contains("onmouseout=""MM_swapImgRestore();""", boton)
+        Assert.Contains("onmousedown=""MM_swapImage('btnGuardar','','../../img/botones_cli/guardar.gif',1);""", boton)
         Assert.Contains("alt=""-""", boton)
         Assert.Contains("title=""Guardar los cambios""", boton)
         Assert.Contains("onclick=""document.body.style.cursor='wait';return custompb('','btnGuardar','btnGuardar');""", boton)
