@@ -8,7 +8,9 @@ Imports System.Web.UI.HtmlControls
 Imports System.Resources
 
 Public Class Reporte
-    Private Shared TextoOTCabecera As String = ""
+    ' GetItemValue keeps each item's value in HttpContext.Items under this prefix, so a value lasts
+    ' for the request that read it and is never handed to another report or user.
+    Private Const TextoOTCabecera As String = "controles.Reporte.TextoOTCabecera."
     Public Shared Function opciones(ByVal p_str_opcion As String) As String
 
         ' The session value has the form "name.value|name.value".
@@ -44,10 +46,12 @@ Public Class Reporte
 
     End Function
     Public Shared Function GetItemValue(ByVal ReportItems As Object, ByVal item As String) As String
-        If TextoOTCabecera = "" Then
-            TextoOTCabecera = ReportItems(item).Value.ToString()
+        Dim str_valor As String = CStr(HttpContext.Current.Items(TextoOTCabecera & item))
+        If str_valor = "" Then
+            str_valor = ReportItems(item).Value.ToString()
+            HttpContext.Current.Items(TextoOTCabecera & item) = str_valor
         End If
-        Return TextoOTCabecera
+        Return str_valor
 
     End Function
 

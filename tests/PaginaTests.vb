@@ -90,8 +90,8 @@ Public Class PaginaTests
     End Sub
 
     <Fact>
-    Public Sub GetItemValueGuardaElPrimerTitulo()
+    Public Sub GetItemValueNoPasaElTituloDeUnaPeticionALaSiguiente()
         Assert.Equal("Primero", Sitio.Etiqueta(sitio.Guardar("", "uno", "Primero"), "lblTitulo"))
-        Assert.Equal("Primero", Sitio.Etiqueta(sitio.Guardar("", "uno", "Segundo"), "lblTitulo"))
+        Assert.Equal("Segundo", Sitio.Etiqueta(sitio.Guardar("", "uno", "Segundo"), "lblTitulo"))
     End Sub
 End Class
