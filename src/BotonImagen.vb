@@ -110,9 +110,9 @@ Public Class BotonImagen
 
     Private Sub BotonImagen_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles MyBase.Click
 
-        ' Init runs before view state is restored, so esHabilitado holds the value from the
-        ' markup. A button disabled there ends the response before other handlers or rendering
-        ' run.
+        ' Load runs after view state is restored, so esHabilitado holds the state that the page
+        ' left the button in. A disabled button ends the response before other handlers or
+        ' rendering run.
         Me.Enabled = esHabilitado
         If Not esHabilitado Then
             HttpContext.Current.Response.End()
@@ -120,7 +120,7 @@ Public Class BotonImagen
 
     End Sub
 
-    Private Sub BotonImagen_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
+    Private Sub BotonImagen_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         esHabilitado = Me.Enabled
 

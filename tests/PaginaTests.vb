@@ -31,8 +31,16 @@ Public Class Sitio
 
     ' Posts the page back as a click on btnGuardar with the three text boxes.
     Public Function Guardar(ByVal opciones As String, ByVal nombre As String, ByVal titulo As String) As String
-        Dim campos As New NameValueCollection From {{"txtOpciones", opciones}, {"txtNombre", nombre}, {"txtTitulo", titulo}, {"btnGuardar.x", "3"}, {"btnGuardar.y", "4"}}
-        For Each oculto As Match In Regex.Matches(Leer(), "name=""(__\w+)"" id=""\w+"" value=""([^""]*)""")
+        Return Enviar(Leer(), New NameValueCollection From {{"txtOpciones", opciones}, {"txtNombre", nombre}, {"txtTitulo", titulo}, {"btnGuardar.x", "3"}, {"btnGuardar.y", "4"}})
+    End Function
+
+    ' Posts back the page that html holds as a click on btnBorrar.
+    Public Function Borrar(ByVal html As String) As String
+        Return Enviar(html, New NameValueCollection From {{"btnBorrar.x", "3"}, {"btnBorrar.y", "4"}})
+    End Function
+
+    Private Function Enviar(ByVal html As String, ByVal campos As NameValueCollection) As String
+        For Each oculto As Match In Regex.Matches(html, "name=""(__\w+)"" id=""\w+"" value=""([^""]*)""")
             campos(oculto.Groups(1).Value) = oculto.Groups(2).Value
         Next
         Return HttpUtility.HtmlDecode(Text.Encoding.UTF8.GetString(New WebClient().UploadValues(Pagina, campos)))
@@ -87,6 +95,12 @@ Public Class PaginaTests
     Public Sub OpcionesDaLaPrimeraEntradaDelNombreOMenosUno()
         Assert.Equal("tw", Sitio.Etiqueta(sitio.Guardar("comercial.GL|uno.tw|uno.xx", "uno", ""), "lblOpcion"))
         Assert.Equal("-1", Sitio.Etiqueta(sitio.Guardar("comercial.GL|uno.tw", "dos", ""), "lblOpcion"))
+    End Sub
+
+    <Fact>
+    Public Sub BotonDeshabilitadoEnElMarcadoYHabilitadoEnCodigoLlegaASuManejador()
+        Dim html As String = sitio.Guardar("comercial.GL|uno.tw", "uno", "")
+        Assert.Equal("-1", Sitio.Etiqueta(sitio.Borrar(html), "lblOpcion"))
     End Sub
 
     <Fact>

@@ -11,7 +11,8 @@
     <p>
         <cc:BotonImagen ID="btnGuardar" runat="server" ImageUrl="~/img/botones/guardar.gif"
             OnClientClick="document.body.style.cursor='wait'" OnClick="btnGuardar_Click" />
-        <cc:BotonImagen ID="btnBorrar" runat="server" ImageUrl="~/img/botones/Borrar.gif" Enabled="false" />
+        <cc:BotonImagen ID="btnBorrar" runat="server" ImageUrl="~/img/botones/Borrar.gif" Enabled="false"
+            OnClick="btnBorrar_Click" />
     </p>
     <p>Reporte.opciones: <asp:Label ID="lblOpcion" runat="server" /></p>
     <p>Reporte.GetItemValue: <asp:Label ID="lblTitulo" runat="server" /></p>
