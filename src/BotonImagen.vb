@@ -78,7 +78,7 @@ Public Class BotonImagen
             ' The tooltip key is the file name up to its first dot, so
             ' ".../botones_dis/Guardar.png" looks up "guardar".
             Dim strVecImg() As String = Me.ImageUrl.Split(CChar("/"))
-            Dim strUrlImg As String = strVecImg(Me.ImageUrl.Split(CChar("/")).Length - 1)
+            Dim strUrlImg As String = strVecImg(strVecImg.Length - 1)
             strImg = strUrlImg.Split(CChar("."))(0)
             ' Assembly.Load throws if the site has no App_GlobalResources assembly.
             objResourceManager = New Resources.ResourceManager("Resources.res_botones", System.Reflection.Assembly.Load("App_GlobalResources"))
