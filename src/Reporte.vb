@@ -33,7 +33,7 @@ Public Class Reporte
                         ' This returns the text between the first and second dot, so "uno" in
                         ' "comercial.GL|uno.tw" gives "tw". A matching entry with no dot throws
                         ' here.
-                        Return str_parametro.Split(".")(1).ToString
+                        Return str_parametro.Split(".")(1)
                     End If
                 Next
 
